@@ -139,6 +139,22 @@ namespace BorderSkin
             SnapWindow(Window, TestSnap());
         }
 
+        /// <summary>
+        /// A window snapped to a side or the top keeps its size to be restored at the next drag.
+        /// </summary>
+        public static void SnapWindow(TopLevelWindow Window, SnapType Type)
+        {
+            SnappedPreview.Hide();
+            if (Type != SnapType.None)
+            {
+                SnapInfo Info = new SnapInfo();
+                Info.Window = Window;
+                Info.RestoreSize = Window.Bounds.Size;
+                SnappedWindows.Add(Info);
+                Window.Bounds = GetSnapRectangle(Type);
+            }
+        }
+
         private static Rectangle GetCurrentWorkingArea()
         {
             return Screen.GetWorkingArea(Cursor.Position);

@@ -1,9 +1,13 @@
+using System;
+using System.Collections.Generic;
 using System.Windows.Forms;
 
 namespace BorderSkin
 {
     public partial class HideBarsManager
     {
+        private const int HideMenuBarCommand = 3;
+        private const int HideAddressBarCommand = 4;
 
         public static void Load()
         {
@@ -29,6 +33,18 @@ namespace BorderSkin
         {
             UpdateFromList(ExplorerSkinningManager.SkinnedWindows);
             UpdateFromList(BorderSkiningManager.SkinnedWindows);
+        }
+
+        /// <summary>
+        /// Sends each window's hook the hide-bar commands of the current settings.
+        /// </summary>
+        public static void UpdateFromList(List<SkinWindow> Windows)
+        {
+            foreach (SkinWindow Window in Windows)
+            {
+                WinAPI.SendMessage(Window.Parent.Handle, (int)WindowsEvents.Message, (IntPtr)HideMenuBarCommand, (IntPtr)(Settings.HideMenuBar ? 1 : 0));
+                WinAPI.SendMessage(Window.Parent.Handle, (int)WindowsEvents.Message, (IntPtr)HideAddressBarCommand, (IntPtr)(Settings.HideAddressbar ? 1 : 0));
+            }
         }
     }
 }

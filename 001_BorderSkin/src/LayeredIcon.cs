@@ -17,6 +17,7 @@ namespace BorderSkin
 
         public LayeredIcon(SkinBorder Parent) : base(Parent) 
         { 
+            IconBuffer = new GraphicsImage(DefaultIconSize);
         }
 
         public Icon Icon
@@ -70,6 +71,7 @@ namespace BorderSkin
         protected override void Dispose(bool disposing)
         {
             Program.DisposeObject(_IconBitmap);
+            Program.DisposeObject(IconBuffer);
             
             base.Dispose(disposing);
         }

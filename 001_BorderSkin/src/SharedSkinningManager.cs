@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
@@ -33,6 +34,22 @@ public partial class SharedSkinningManager
     // IsClosing is set only when the border is not restored, and before Dispose runs.
     sw.IsClosing = !RestoreBorder;
     sw.Dispose();
+  }
+
+  /// <summary>
+  /// Removes the window's own border, hides its bars as the settings say, then shows the skin.
+  /// </summary>
+  public static void PrepareSkinWindow(SkinWindow Window)
+  {
+    WinAPI.SendMessage(Window.Parent.Handle, (int)WindowsEvents.Message, (IntPtr)BorderRemove, (IntPtr)1);
+    HideBarsManager.UpdateFromList(new List<SkinWindow> { Window });
+    Window.Visible = true;
+    Window.Update();
+  }
+
+  public static void RestoreBorder(SkinWindow Window)
+  {
+    WinAPI.SendMessage(Window.Parent.Handle, (int)WindowsEvents.Message, (IntPtr)BorderRemove, IntPtr.Zero);
   }
 
   public static bool CheckNew(TopLevelWindow Window, WindowsEvents WindowEvent, nint ExtendedData)

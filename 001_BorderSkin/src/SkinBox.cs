@@ -224,6 +224,8 @@ namespace BorderSkin
 					AllControls.Add(MyBoxButton);
 				}
 				this.Width = SkinElement.TextWidth(Longest) + this.SkinElement.StretchRect.Left + this.SkinElement.StretchRect.Right;
+				this.VScrollBar.Maximum = Math.Max(0, this.List.Count - MaxListCount);
+				this.UpdateListItems();
 			}
 		}
 		
