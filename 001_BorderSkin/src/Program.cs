@@ -18,6 +18,8 @@ public static class Program
     {
         UIThread = new Control();
         UIThread.CreateControl();
+        // Mono sets up the terminal here, reading its reply before the hook reads commands there.
+        Console.CancelKeyPress += OnCancelKeyPress;
 
         Settings.Load();
         WindowsHook.Start();
@@ -34,7 +36,6 @@ public static class Program
         SettingsWatcher.Renamed += OnSettingsFileChanged;
         SettingsWatcher.EnableRaisingEvents = true;
 
-        Console.CancelKeyPress += OnCancelKeyPress;
         Application.ApplicationExit += OnApplicationExit;
         Application.Run();
     }

@@ -19,6 +19,7 @@
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
+#include <termios.h>
 
 /* The hook's message numbers, as the callback receives them. */
 enum {
@@ -359,6 +360,12 @@ static void *read_commands(void *unused)
 static void start_reader(void)
 {
     pthread_t thread;
+    struct termios terminal;
+    /* Mono's console set-up turns off a terminal's echo and line editing: commands are typed lines. */
+    if (tcgetattr(0, &terminal) == 0) {
+        terminal.c_lflag |= ICANON | ECHO;
+        tcsetattr(0, TCSANOW, &terminal);
+    }
     if (pthread_create(&thread, NULL, read_commands, NULL) == 0)
         pthread_detach(thread);
 }
