@@ -1,3 +1,5 @@
+using System.Collections.Generic;
+
 namespace BorderSkin;
 
 /// <summary>
@@ -83,7 +85,8 @@ public static class Settings
         string ExplorerSkinName = Ini.GetValue(General, "ExplorerSkin", "");
         if (!ExplorerSkin.IsExplorerSkin(ExplorerSkinName))
         {
-            ExplorerSkinName = ExplorerSkin.AllExplorerSkins.Count > 0 ? ExplorerSkin.AllExplorerSkins[0] : null;
+            List<string> ExplorerSkins = ExplorerSkin.AllExplorerSkins;
+            ExplorerSkinName = ExplorerSkins.Count > 0 ? ExplorerSkins[0] : null;
         }
         if (ExplorerSkinName != null && LoadedExplorerSkin != ExplorerSkinName + "\\" + ColorScheme)
         {

@@ -37,7 +37,7 @@ public class SkinWindow : IDisposable
         UpdateBounds = Parent.Bounds;
         TopBorder.TitleButton.Text = Parent.Title;
         _Maximized = Parent.Maximized;
-        Enabled = Parent.Enabled;
+        _Enabled = Parent.Enabled;
         BoundsTimer.Interval = 15;
         BoundsTimer.Tick += OnBoundsTimerTick;
         BoundsTimer.Start();
@@ -63,7 +63,7 @@ public class SkinWindow : IDisposable
         set
         {
             _Activated = value;
-            ApplyState();
+            Update();
         }
     }
 
@@ -73,18 +73,8 @@ public class SkinWindow : IDisposable
         set
         {
             _Maximized = value;
-            ApplyState();
+            Update();
         }
-    }
-
-    private void ApplyState()
-    {
-        foreach (SkinBorder Border in Borders)
-        {
-            Border.Activated = _Activated;
-            Border.Maximized = _Maximized;
-        }
-        Update();
     }
 
     public Icon Icon
@@ -122,13 +112,6 @@ public class SkinWindow : IDisposable
         set
         {
             _Enabled = value;
-            foreach (SkinBorder Border in Borders)
-            {
-                foreach (LayeredControlBase Control in Border.LayeredControls)
-                {
-                    Control.Enabled = value;
-                }
-            }
             Update();
         }
     }
