@@ -103,16 +103,17 @@ namespace BorderSkin
 
             foreach (var SnappedInfo in SnappedWindows)
             {
-                // The cursor position is scaled by the ratio of the restore width to the current
-                // width. For example, with a restore width of 800, a current width of 960 and the
-                // cursor at X 600, NewLeftLocation is 500. After the resize the window then shifts
+                // The cursor's offset in the window is scaled by the ratio of the restore width to the current
+                // width. For example, with a restore width of 800, a current width of 960 and the cursor 600
+                // from the window's left edge, NewLeftLocation is 500. After the resize the window then shifts
                 // right by 100, to keep roughly the same relative grip point under the cursor.
                 if (SnappedInfo.Window == Window)
                 {
                     //restore window proportionally
-                    int NewLeftLocation = (int)Math.Round((double)(SnappedInfo.RestoreSize.Width * Cursor.Position.X) / Window.Width);
+                    int GripX = Cursor.Position.X - Window.Left;
+                    int NewLeftLocation = (int)Math.Round((double)(SnappedInfo.RestoreSize.Width * GripX) / Window.Width);
                     Window.Size = SnappedInfo.RestoreSize;
-                    Window.Left += Cursor.Position.X - NewLeftLocation;
+                    Window.Left += GripX - NewLeftLocation;
 
                     // Removing while enumerating is only possible because the loop breaks straight
                     // after. A window has at most one entry acted on per drag.

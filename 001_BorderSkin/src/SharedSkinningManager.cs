@@ -81,7 +81,7 @@ public partial class SharedSkinningManager
 
       case WindowsEvents.DeActivating:
         {
-          if (RuntimeHelpers.GetObjectValue(FoundWindow) != RuntimeHelpers.GetObjectValue(ExtendedData))
+          if (System.Windows.Forms.Control.FromHandle(ExtendedData) is not SkinBorder Border || Border.Window != FoundWindow)
           {
             FoundWindow.Activated = ActiveState.InActive;
           }

@@ -196,7 +196,7 @@ namespace BorderSkin
 					MyBoxButton.SkinElement = this.BoxButton;
 					if (TEXT.Contains("::"))
 						TEXT = ExtendedFileInfo.GetDisplayName(TEXT);
-					else if (Path[Path.Length-2] == ':' && Path[Path.Length-1] == '\\')
+					else if (Path.Length > 1 && Path[Path.Length-2] == ':' && Path[Path.Length-1] == '\\')
 						TEXT = ExtendedFileInfo.GetDisplayName(Path);
 					else if (System.IO.Path.GetFileName(Path).Length > 0)
 						TEXT = System.IO.Path.GetFileName(Path);
@@ -236,7 +236,7 @@ namespace BorderSkin
 			int cur;
 			int TopPos = this.SkinElement.ContentRect.Top;
 			loopTo = checked (this.VScrollBar.Value + MaxListCount - 1);
-			if (loopTo < MaxListCount) { loopTo = checked (this.List.Count - 1); }
+			if (this.List.Count < MaxListCount) { loopTo = checked (this.List.Count - 1); }
 			cur = this.VScrollBar.Value;
 			BoxButton B;
 			

@@ -149,6 +149,13 @@ public class BorderSkinTests : IDisposable
         Host.Command("title 101 Readme");
         Assert.Equal("Readme", Skin.Text);
         Assert.Equal("30", Host.Command("size 101 500 350"));
+
+        // Activation passing to its own border keeps the skin active; to another window, it does not.
+        int Result = 0;
+        BorderSkiningManager.Handler(WindowsEvents.DeActivating, Host.Window(101), Host.TopBorder(Skin).Handle, ref Result);
+        Assert.Equal(ActiveState.Active, Skin.Activated);
+        Host.Command("open 102 Paint 10 40 300 200 Picture");
+        Assert.Equal(ActiveState.InActive, Skin.Activated);
         Host.Command("close 101");
         Assert.DoesNotContain(Skin, BorderSkiningManager.SkinnedWindows);
     });
@@ -209,6 +216,9 @@ public class BorderSkinTests : IDisposable
         Box.List = new List<string> { @"C:\", @"::{20D04FE0}\Documents", "/home/me/Music", "/home/me/" };
         Assert.Equal(new[] { "C:", "Documents", "Music", "/home/me/" }, Box.Controls.Select(Button => Button.Text));
         Assert.Equal(new[] { false, false, true, false }, Box.Controls.Select(Button => Button.Bold));
+        // More places than the box's eighteen rows, some named with one letter.
+        Box.List = Enumerable.Range(0, 20).Select(Place => Place.ToString()).ToList();
+        Assert.Equal(18, Box.Controls.Count);
     });
 
     [Fact]
@@ -223,7 +233,7 @@ public class BorderSkinTests : IDisposable
     });
 
     [Fact]
-    public void DropAtTheLeftEdgeSnapsAndTheNextDragRestoresTheSize() => Host.Run(() =>
+    public void DropAtTheLeftOrRightEdgeSnapsAndTheNextDragRestoresTheSize() => Host.Run(() =>
     {
         Host.Command("open 701 Notepad 300 200 500 350 Notes");
         Rectangle Area = Screen.GetWorkingArea(Point.Empty);
@@ -237,6 +247,15 @@ public class BorderSkinTests : IDisposable
         Cursor.Position = new Point(Area.X + Area.Width / 4, Area.Y + 300);
         Host.Command("drag 701");
         Assert.Equal(new Rectangle(Area.X + Area.Width / 4 - 250, Area.Y, 500, 350), Host.Window(701).Bounds);
+
+        // Snapped right and grabbed a tenth of its width in, it keeps the grip a tenth of 500 in.
+        Cursor.Position = new Point(Area.Right - 5, Area.Y + 300);
+        Host.Command("move 701 900 300");
+        Host.Command("drop 701");
+        Rectangle Right = Host.Window(701).Bounds;
+        Cursor.Position = new Point(Right.X + Right.Width / 10, Area.Y + 300);
+        Host.Command("drag 701");
+        Assert.Equal(Right.X + Right.Width / 10 - 50, Host.Window(701).Left);
     });
 
     [Fact]
