@@ -66,7 +66,7 @@ namespace BorderSkin
         /// The window is added to the list before preparation, so lookups during PrepareSkinWindow
         /// already find it. The event argument is not used here.
         /// </summary>
-        public static SkinWindow CreateSkinWindow(TopLevelWindow Window, BorderTheme Skin, bool IsExcluded, WindowsEvents w)
+        public static SkinWindow CreateSkinWindow(TopLevelWindow Window, BorderTheme Skin, bool IsExcluded, WindowsEvents WindowEvent)
         {
             SkinWindow skinWindow = new SkinWindow(Window, Skin, IsExcluded);
             SkinnedWindows.Add(skinWindow);
@@ -86,38 +86,38 @@ namespace BorderSkin
             return null;
         }
         
-        public static SkinWindow NewWindowDetected(TopLevelWindow Window, WindowsEvents w)
+        public static SkinWindow NewWindowDetected(TopLevelWindow Window, WindowsEvents WindowEvent)
         {
             // A non-empty include list overrides the exclude list: only listed windows are
             // skinned, using the entry's own theme when it has one and the global theme otherwise.
             if (Settings.IncludeList.HasWindows)
             {
-                ExcludedWindow i = Settings.IncludeList[Window];
-                if (i != null)
+                ExcludedWindow Included = Settings.IncludeList[Window];
+                if (Included != null)
                 {
-                    BorderTheme k = Settings.Skin;
-                    if (i.Skin != null)
+                    BorderTheme Theme = Settings.Skin;
+                    if (Included.Skin != null)
                     {
-                        k = i.Skin;
+                        Theme = Included.Skin;
                     }
-                    return CreateSkinWindow(Window, k, false, w);
+                    return CreateSkinWindow(Window, Theme, false, WindowEvent);
                 }
             }
             else
             {
-                ExcludedWindow j = Settings.ExcludeList[Window];
-                if (j != null)
+                ExcludedWindow Excluded = Settings.ExcludeList[Window];
+                if (Excluded != null)
                 {
                     // Excluded windows are skinned only when their entry carries its own theme,
                     // and they are marked as excluded. Excluded entries without a theme get null.
-                    if (j.HasSkin)
+                    if (Excluded.HasSkin)
                     {
-                        return CreateSkinWindow(Window, j.Skin, true, w);
+                        return CreateSkinWindow(Window, Excluded.Skin, true, WindowEvent);
                     }
                 }
                 else
                 {
-                    return CreateSkinWindow(Window, Settings.Skin, false, w);
+                    return CreateSkinWindow(Window, Settings.Skin, false, WindowEvent);
                 }
             }
             return null;
@@ -125,10 +125,10 @@ namespace BorderSkin
         
         private static bool Check(TopLevelWindow Window, WindowsEvents WindowEvent, IntPtr Extended)
         {
-            bool k = SharedSkinningManager.CheckNew(Window, WindowEvent, Extended);
+            bool IsNew = SharedSkinningManager.CheckNew(Window, WindowEvent, Extended);
             // When explorer skinning is on, explorer windows are left to their own skinner.
-            bool j = ((Settings.ExplorerSkinning) &&( ((Settings.ExplorerSkinning) &&(ExplorerSkinWindow.IsExplorerWindow(Window))) ));
-            if ((!k) ||( j ))
+            bool IsExplorerSkinned = Settings.ExplorerSkinning && ExplorerSkinWindow.IsExplorerWindow(Window);
+            if (!IsNew || IsExplorerSkinned)
             {
                 return false;
             }
