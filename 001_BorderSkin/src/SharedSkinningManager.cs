@@ -11,28 +11,28 @@ public partial class SharedSkinningManager
   {
   }
 
-  public static void RemoveSkinWindow(SkinWindow sw, bool RemoveList = false, bool RestoreBorder = false)
+  public static void RemoveSkinWindow(SkinWindow Window, bool RemoveList = false, bool RestoreBorder = false)
   {
     if (RestoreBorder)
     {
-      SharedSkinningManager.RestoreBorder(sw);
+      SharedSkinningManager.RestoreBorder(Window);
     }
 
     if (RemoveList)
     {
       // The list is chosen by the skin's runtime type.
-      if (sw is ExplorerSkinWindow)
+      if (Window is ExplorerSkinWindow)
       {
-        ExplorerSkinningManager.SkinnedWindows.Remove(sw);
+        ExplorerSkinningManager.SkinnedWindows.Remove(Window);
       }
       else
       {
-        BorderSkiningManager.SkinnedWindows.Remove(sw);
+        BorderSkiningManager.SkinnedWindows.Remove(Window);
       }
     }
     // IsClosing is set only when the border is not restored, and before Dispose runs.
-    sw.IsClosing = !RestoreBorder;
-    sw.Dispose();
+    Window.IsClosing = !RestoreBorder;
+    Window.Dispose();
   }
 
   /// <summary>
@@ -56,9 +56,9 @@ public partial class SharedSkinningManager
     bool becomingVisible = WindowEvent == WindowsEvents.VisibleChanging && ExtendedData != 0;
     // The pattern binds tighter than &&, so Window.Visible is required for all three events, not
     // just SizeChanging.
-    bool changingVisible = WindowEvent is WindowsEvents.Activating or WindowsEvents.LocationChanging or WindowsEvents.SizeChanging && Window.Visible;
+    bool changingWhileVisible = WindowEvent is WindowsEvents.Activating or WindowsEvents.LocationChanging or WindowsEvents.SizeChanging && Window.Visible;
 
-    if (!becomingVisible && !changingVisible)
+    if (!becomingVisible && !changingWhileVisible)
     {
       return false;
     }
@@ -69,7 +69,6 @@ public partial class SharedSkinningManager
 
   public static void Handler(SkinWindow FoundWindow, WindowsEvents WindowEvent, TopLevelWindow Window, nint ExtendedData, ref int Result)
   {
-    string str;
     switch (WindowEvent)
     {
       case WindowsEvents.Activating:
@@ -177,8 +176,7 @@ public partial class SharedSkinningManager
 
       case WindowsEvents.TitleChanging:
         {
-          str = Marshal.PtrToStringAuto(ExtendedData);
-          FoundWindow.Text = str;
+          FoundWindow.Text = Marshal.PtrToStringAuto(ExtendedData);
           break;
         }
 
