@@ -195,8 +195,6 @@ namespace BorderSkin
 
         private static Rectangle GetSnapRectangle(SnapType SnapType)
         {
-            Rectangle Bounds = new Rectangle();
-
             switch (SnapType)
             {
                 case SnapType.Left:
@@ -208,7 +206,7 @@ namespace BorderSkin
             }
 
             // SnapType.None falls through to an empty rectangle.
-            return Bounds;
+            return new Rectangle();
         }
 
         /// <summary>
@@ -218,8 +216,6 @@ namespace BorderSkin
         /// </summary>
         private static SnapType TestSnap()
         {
-            Rectangle CurrentWorkingArea;
-            CurrentWorkingArea = GetCurrentWorkingArea();
             if (Cursor.Position.X >= LeftSnapBounds.X)
             {
                 if (Cursor.Position.X <= LeftSnapBounds.X + SnapEdgesIncrement)
