@@ -68,7 +68,7 @@ public class ExplorerSkinWindow : SkinWindow
         Box.UseRecentIcon = true;
         Box.CurrentIndex = Places.IndexOf(Text);
         Box.List = new List<string>(Places);
-        Box.Height = Math.Min(Places.Count, 18) * Box.BoxButton.FrameHeight;
+        Box.Height = Math.Min(Places.Count, SkinBox.MaxListCount) * Box.BoxButton.FrameHeight;
         Box.Left = TopBorder.Left + RecentButton.Location.X;
         Box.Top = TopBorder.Top + RecentButton.Location.Y + RecentButton.Size.Height;
         Box.Show();

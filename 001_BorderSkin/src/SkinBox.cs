@@ -29,7 +29,7 @@ namespace BorderSkin
 		public bool AlsoChecked;
 		public bool UseRecentIcon;
 		
-		private const int MaxListCount = 18;
+		public const int MaxListCount = 18;
 		private const int MaxWidth = 230;
 		private const int MinWidth = 130;
 		
@@ -63,7 +63,7 @@ namespace BorderSkin
         public SkinBox(SkinElement Box, SkinElement BoxButton, SkinElement Icons)
 		{
 			this.MouseLeave += new  System.EventHandler(SkinBox_MouseLeave);
-		    this.Deactivate += new System.EventHandler(Me_Deactivate);
+		    this.Deactivate += new System.EventHandler(SkinBox_Deactivate);
         	this.SkinElement = Box;
 			this.BoxButton = BoxButton;
 		    RecentIconElement = Icons;
@@ -116,7 +116,7 @@ namespace BorderSkin
 			G.Dispose();
 		}
 		
-		public void Me_DeActivate()
+		public void DeActivate()
 		{
 			this.Hide();
 		}
@@ -124,8 +124,7 @@ namespace BorderSkin
 		public void OnButtonsClick(object sender, MouseEventArgs e)
 		{
 			BoxButton MyButton = (BoxButton)sender;
-			NaviagteEventHandler NaviagteEvent = this.Naviagte;
-			if (NaviagteEvent != null) NaviagteEvent.Invoke(this, MyButton.Path.ToString());
+			this.Naviagte?.Invoke(this, MyButton.Path);
 		}
 		
 		public Rectangle Bounds
@@ -186,24 +185,23 @@ namespace BorderSkin
 				this.RemoveControls(true);
 				String Longest = "";
 				int cur;
-				cur = 0;
 				int loopTo = checked (this.List.Count - 1);
 				for (cur = 0; cur <= loopTo; cur++)
 				{
 					string Path = List[cur];
-					string TEXT = Path;
+					string DisplayText = Path;
 					BoxButton MyBoxButton = new BoxButton(this);
 					MyBoxButton.SkinElement = this.BoxButton;
-					if (TEXT.Contains("::"))
-						TEXT = ExtendedFileInfo.GetDisplayName(TEXT);
+					if (DisplayText.Contains("::"))
+						DisplayText = ExtendedFileInfo.GetDisplayName(DisplayText);
 					else if (Path.Length > 1 && Path[Path.Length-2] == ':' && Path[Path.Length-1] == '\\')
-						TEXT = ExtendedFileInfo.GetDisplayName(Path);
+						DisplayText = ExtendedFileInfo.GetDisplayName(Path);
 					else if (System.IO.Path.GetFileName(Path).Length > 0)
-						TEXT = System.IO.Path.GetFileName(Path);
+						DisplayText = System.IO.Path.GetFileName(Path);
 					else
-						TEXT = Path;
+						DisplayText = Path;
 		
-					MyBoxButton.Text = TEXT;
+					MyBoxButton.Text = DisplayText;
 					MyBoxButton.Path = Path;
 					
 					if (UseRecentIcon)
@@ -220,7 +218,7 @@ namespace BorderSkin
 						MyBoxButton.Bold = true;
 						MyBoxButton.Checked = this.AlsoChecked;
 					}
-					if (TEXT.Length > Longest.Length) { Longest = TEXT; }
+					if (DisplayText.Length > Longest.Length) { Longest = DisplayText; }
 					AllControls.Add(MyBoxButton);
 				}
 				this.Width = SkinElement.TextWidth(Longest) + this.SkinElement.StretchRect.Left + this.SkinElement.StretchRect.Right;
@@ -237,7 +235,6 @@ namespace BorderSkin
 			int TopPos = this.SkinElement.ContentRect.Top;
 			loopTo = checked (this.VScrollBar.Value + MaxListCount - 1);
 			if (this.List.Count < MaxListCount) { loopTo = checked (this.List.Count - 1); }
-			cur = this.VScrollBar.Value;
 			BoxButton B;
 			
 			for (cur = this.VScrollBar.Value; cur <= loopTo; cur++)
@@ -297,9 +294,9 @@ namespace BorderSkin
 			this.UpdateListItems();
 		}
 		
-		private void Me_Deactivate(object sender, System.EventArgs e)
+		private void SkinBox_Deactivate(object sender, System.EventArgs e)
 		{
-			this.Me_DeActivate();
+			this.DeActivate();
 		}
 	}
 	
