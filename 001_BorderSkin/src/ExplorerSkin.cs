@@ -69,10 +69,8 @@ namespace BorderSkin
 
 		public static ExplorerSkin LoadTheme(string SkinName, string ColorSchemeName)
 		{
-			ExplorerSkin ret;
 			string SkinPath = GetSkinFolder(SkinName);
-			ret = new ExplorerSkin(SkinPath, ColorSchemeName);
-			return ret;
+			return new ExplorerSkin(SkinPath, ColorSchemeName);
 		}
 
 		public static bool IsExplorerSkin(string SkinName)
@@ -86,13 +84,13 @@ namespace BorderSkin
 		{
 			get
             {
-				List<string> Schemes = new List<string> ();
+				List<string> SkinNames = new List<string> ();
 				DirectoryInfo SkinDirectory = new DirectoryInfo (SkinPaths.SkinsFolder);
 				foreach (DirectoryInfo ChildDirectory in SkinDirectory.GetDirectories ()) {
 					if (IsExplorerSkin (ChildDirectory.Name))
-						Schemes.Add (ChildDirectory.Name);
+						SkinNames.Add (ChildDirectory.Name);
 				}
-				return Schemes;
+				return SkinNames;
 			}
 		}
 	}
