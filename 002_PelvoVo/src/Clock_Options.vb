@@ -12,7 +12,7 @@ Public Class Clock_Options
     ''' The value names written, not the control names, decide the look. The Violet swatch stores
     ''' "Purple" and the Purple swatch stores "Violet".
     ''' </summary>
-    Private Sub PictureBox7_Click(sender As System.Object, e As System.EventArgs) Handles Silver.Click
+    Private Sub Silver_Click(sender As System.Object, e As System.EventArgs) Handles Silver.Click
         ' The Software\Evteren key must already exist. OpenSubKey returns Nothing for a missing
         ' key, so the chained SetValue would throw.
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
@@ -24,7 +24,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Silver")
     End Sub
 
-    Private Sub PictureBox8_Click(sender As Object, e As System.EventArgs) Handles Pink.Click
+    Private Sub Pink_Click(sender As Object, e As System.EventArgs) Handles Pink.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Pink")
 
@@ -32,7 +32,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Pink")
     End Sub
 
-    Private Sub PictureBox1_Click(sender As System.Object, e As System.EventArgs) Handles Blue.Click
+    Private Sub Blue_Click(sender As System.Object, e As System.EventArgs) Handles Blue.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
            "Evteren", True).SetValue("ClockGradient", "Blue")
 
@@ -40,7 +40,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Blue")
     End Sub
 
-    Private Sub PictureBox2_Click(sender As Object, e As System.EventArgs) Handles Violet.Click
+    Private Sub Violet_Click(sender As Object, e As System.EventArgs) Handles Violet.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Purple")
 
@@ -48,7 +48,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Purple")
     End Sub
 
-    Private Sub PictureBox3_Click(sender As Object, e As System.EventArgs) Handles Purple.Click
+    Private Sub Purple_Click(sender As Object, e As System.EventArgs) Handles Purple.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Violet")
 
@@ -56,7 +56,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Violet")
     End Sub
 
-    Private Sub PictureBox4_Click(sender As Object, e As System.EventArgs) Handles Green.Click
+    Private Sub Green_Click(sender As Object, e As System.EventArgs) Handles Green.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Green")
 
@@ -67,7 +67,7 @@ Public Class Clock_Options
     ''' <summary>
     ''' DarkRed and Red both store "Red" as the first colour and differ only in the second.
     ''' </summary>
-    Private Sub PictureBox5_Click(sender As Object, e As System.EventArgs) Handles DarkRed.Click
+    Private Sub DarkRed_Click(sender As Object, e As System.EventArgs) Handles DarkRed.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Red")
 
@@ -75,7 +75,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Red")
     End Sub
 
-    Private Sub PictureBox6_Click(sender As System.Object, e As System.EventArgs) Handles Orange.Click
+    Private Sub Orange_Click(sender As System.Object, e As System.EventArgs) Handles Orange.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
        "Evteren", True).SetValue("ClockGradient", "Orange")
 
@@ -83,7 +83,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Dark Orange")
     End Sub
 
-    Private Sub PictureBox10_Click(sender As Object, e As System.EventArgs) Handles Red.Click
+    Private Sub Red_Click(sender As Object, e As System.EventArgs) Handles Red.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Red")
 
@@ -91,7 +91,7 @@ Public Class Clock_Options
           "Evteren", True).SetValue("ClockGradient2", "Indian Red")
     End Sub
 
-    Private Sub PictureBox9_Click(sender As System.Object, e As System.EventArgs) Handles LightPurple.Click
+    Private Sub LightPurple_Click(sender As System.Object, e As System.EventArgs) Handles LightPurple.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
            "Evteren", True).SetValue("ClockGradient", "Pale Violet Red")
 
@@ -99,7 +99,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Medium Violet Red")
     End Sub
 
-    Private Sub PictureBox11_Click(sender As Object, e As System.EventArgs) Handles LightGreen.Click
+    Private Sub LightGreen_Click(sender As Object, e As System.EventArgs) Handles LightGreen.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Light Green")
 
@@ -107,7 +107,7 @@ Public Class Clock_Options
             "Evteren", True).SetValue("ClockGradient2", "Cadet Green")
     End Sub
 
-    Private Sub PictureBox12_Click(sender As Object, e As System.EventArgs) Handles LightAqua.Click
+    Private Sub LightAqua_Click(sender As Object, e As System.EventArgs) Handles LightAqua.Click
         My.Computer.Registry.CurrentUser.OpenSubKey("Software", True).OpenSubKey(
             "Evteren", True).SetValue("ClockGradient", "Light Blue")
 
