@@ -41,7 +41,7 @@ namespace BorderSkin
             // The base state is always drawn at full opacity, and the hover layer is blended on
             // top of it.
             Draw(State, 255);
-            if (Enabled && HoveringStarted == true)
+            if (Enabled && HoveringStarted)
             {
                 HoverAlpha = HoverAlpha + HoverSpeed;
                 // A step that passes 0 or 255 snaps to the end value, e.g. 252 + 18 jumps to 255,
@@ -130,15 +130,15 @@ namespace BorderSkin
             {
                 if (ForceState != ButtonState.None) return ForceState;
                 ButtonState ReturnState = ButtonState.Disabled;
-                if (Enabled == true)
+                if (Enabled)
                 {
                     ReturnState = ButtonState.Normal;
                     // During a fade the base stays Normal, and the hover or pressed look comes
                     // only from the blended layer.
-                    if (HoveringStarted == false)
+                    if (!HoveringStarted)
                     {
-                        if (Hovered == true & Pressed == false) ReturnState = ButtonState.Hover;
-                        if (Pressed == true & Hovered == true) ReturnState = ButtonState.Pressed;
+                        if (Hovered && !Pressed) ReturnState = ButtonState.Hover;
+                        if (Pressed && Hovered) ReturnState = ButtonState.Pressed;
                     }
                 }
                 return ReturnState;

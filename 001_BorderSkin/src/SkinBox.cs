@@ -280,7 +280,7 @@ namespace BorderSkin
 		{
 			foreach (BoxButton b in this.Controls)
 			{
-				if (b.Checked == false)
+				if (!b.Checked)
 				{
 					b.State = ButtonState.Normal;
 				}
