@@ -77,10 +77,11 @@ public static class Settings
 
         // The themes are loaded again only when their names change.
         string SkinName = Ini.GetValue(General, "Skin", "Plain");
-        if (LoadedSkin != SkinName + "\\" + ColorScheme)
+        string SkinKey = SkinName + "\\" + ColorScheme;
+        if (LoadedSkin != SkinKey)
         {
             Skin = new BorderTheme(BorderTheme.GetSkinFolder(SkinName), ColorScheme);
-            LoadedSkin = SkinName + "\\" + ColorScheme;
+            LoadedSkin = SkinKey;
         }
         string ExplorerSkinName = Ini.GetValue(General, "ExplorerSkin", "");
         if (!ExplorerSkin.IsExplorerSkin(ExplorerSkinName))
@@ -88,10 +89,11 @@ public static class Settings
             List<string> ExplorerSkins = ExplorerSkin.AllExplorerSkins;
             ExplorerSkinName = ExplorerSkins.Count > 0 ? ExplorerSkins[0] : null;
         }
-        if (ExplorerSkinName != null && LoadedExplorerSkin != ExplorerSkinName + "\\" + ColorScheme)
+        string ExplorerSkinKey = ExplorerSkinName + "\\" + ColorScheme;
+        if (ExplorerSkinName != null && LoadedExplorerSkin != ExplorerSkinKey)
         {
             ExplorerSkin = ExplorerSkin.LoadTheme(ExplorerSkinName, ColorScheme);
-            LoadedExplorerSkin = ExplorerSkinName + "\\" + ColorScheme;
+            LoadedExplorerSkin = ExplorerSkinKey;
         }
         IncludeList = new ExcludedWindowList(Ini, "Include", ColorScheme);
         ExcludeList = new ExcludedWindowList(Ini, "Exclude", ColorScheme);
